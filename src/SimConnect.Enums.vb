@@ -124,6 +124,8 @@ Public Class SimConnectEnums
         EVENT_PAUSE_ON = 33
 
         EVENT_NULL = 34
+        EVENT_SOUND = 35
+        EVENT_ENGINE = 36
     End Enum
 
 

@@ -217,7 +217,7 @@ Public Class SimConnectStructs
     ' The next structure reads the com frequencies - just 2 for now
 #Region " STRUCT 9  DefineComms "
     ''' <summary>
-    ''' 30 bytes: two Doubles 16, three Booleans 12 and two Bytes 2.
+    ''' 36 bytes: two Doubles 16, three Booleans 12 and two Integers 8.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, pack:=1)>
     Public Structure Struct9
@@ -228,8 +228,8 @@ Public Class SimConnectStructs
         Dim comreceiveall As Boolean
         Dim com1transmit As Boolean
         Dim com2transmit As Boolean
-        Dim com1status As Byte
-        Dim com2status As Byte
+        Dim com1status As Integer
+        Dim com2status As Integer
     End Structure
 #End Region
 

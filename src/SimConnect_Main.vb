@@ -480,13 +480,13 @@ Public Class SimConnect_Main
 
     End Sub
     ''' <summary>
-    ''' Only IDs answered for REQUEST_THERMAL are recorded; SendThermaltoP3D removes that object
+    ''' Only IDs answered for REQUEST_SENDTHERMAL are recorded; SendThermaltoP3D removes that object
     ''' before creating the next thermal.
     ''' </summary>
     Private Sub p3d_simconnect_OnRecvObjectID(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_ASSIGNED_OBJECT_ID)
 
         Select Case data.dwRequestID
-            Case SimConnectEnums.DATA_REQUESTS.REQUEST_THERMAL
+            Case SimConnectEnums.DATA_REQUESTS.REQUEST_SENDTHERMAL
                 LastThermalID = CInt(data.dwObjectID)
             Case Else
                 Exit Select
@@ -496,7 +496,7 @@ Public Class SimConnect_Main
     End Sub
     Private Sub p3d_simconnect_OnRecvSimobjectData(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_SIMOBJECT_DATA)
         Select Case data.dwRequestID
-            Case SimConnectEnums.DATA_REQUESTS.REQUEST_1
+            Case SimConnectEnums.DATA_REQUESTS.REQUEST_GENERAL
                 'Do any general stuff
                 Dim s1 As SimConnectStructs.Struct1
 
@@ -539,7 +539,7 @@ Public Class SimConnect_Main
                 RaiseEvent sendCommsData(s9)
 
 
-            Case SimConnectEnums.DATA_REQUESTS.REQUEST_SIMPLECONTROLS
+            Case SimConnectEnums.DATA_REQUESTS.REQUEST_CONTROLS
                 ' Cached for the attitude methods below. Until the first packet arrives every
                 ' deflection is zero, so their gates let corrections through.
                 SimpleControls = CType(data.dwData(0), SimConnectStructs.Struct18)
@@ -674,7 +674,7 @@ Public Class SimConnect_Main
                     RaiseEvent SimIsRunning(False)
                 End If
 
-            ' Both the menu item and EVENT_MENUOPEN raise MenuRequest, so a handler cannot tell
+            ' Both the menu item and EVENT_MENUHOTKEY raise MenuRequest, so a handler cannot tell
             ' which one started it.
             Case SimConnectEnums.EVENT_ID.EVENT_MENUREQUEST
                 RaiseEvent MenuRequest()
@@ -682,7 +682,7 @@ Public Class SimConnect_Main
                 'Menu button has been pressed
                 RaiseEvent MenuPress(CInt(data.dwData))
 
-            Case SimConnectEnums.EVENT_ID.EVENT_MENUOPEN
+            Case SimConnectEnums.EVENT_ID.EVENT_MENUHOTKEY
                 RaiseEvent MenuRequest()
 
             Case SimConnectEnums.EVENT_ID.EVENT_SOUND

@@ -1,0 +1,42 @@
+Imports LockheedMartin.Prepar3D.SimConnect
+Imports Xunit
+
+Public Class DataTests
+
+    <Fact>
+    Public Sub AircraftDataReachesTheHost()
+        Dim host As New Host()
+        Dim user As Dictionary(Of String, Object) = Simulator.Aircraft(0)
+        user("TITLE") = "Test Plane"
+        user("ATC ID") = "N123"
+        user("AIRSPEED TRUE") = 120
+        user("PLANE LATITUDE") = 47.5
+        user("COM ACTIVE FREQUENCY:1") = 118.5
+        user("COM STATUS:2") = 3
+        host.Sim.MaualReceive()
+        Assert.Equal("Test Plane", host.General.title)
+        Assert.Equal("N123", host.General.ATCID)
+        Assert.Equal(120.0F, host.Instruments.airspeedTrue)
+        Assert.Equal(47.5, host.Environment.latitude)
+        Assert.Equal(118.5, host.Comms.com1frequency)
+        Assert.Equal(3, host.Comms.com2status)
+    End Sub
+
+    <Fact>
+    Public Sub FirstTitledGeneralDataMarksTheConnection()
+        Dim host As New Host()
+        host.Sim.closeConnection()
+        host.Sim.MaualReceive()
+        Assert.Equal({True, False, True}, host.Connected)
+        Assert.True(host.Sim.RequestConnectedStatus())
+    End Sub
+
+    <Fact>
+    Public Sub UnknownRequestIdIsReported()
+        Dim host As New Host()
+        host.Sim.p3d_simconnect.Post(New SIMCONNECT_RECV_SIMOBJECT_DATA With {.dwRequestID = 99, .dwData = {Nothing}})
+        host.Sim.MaualReceive()
+        Assert.Contains("Sim Msg: Unknown request ID: 99", host.Messages)
+    End Sub
+
+End Class
