@@ -4,7 +4,7 @@ Imports LockheedMartin.Prepar3D.SimConnect
 
 
 ''' <summary>
-''' Registers the Struct1 and LocationStuct definitions, maps the time-setting and pause events,
+''' Registers the Struct1, LocationStuct, Struct10, Struct15 and Struct16 definitions, maps the time-setting and pause events,
 ''' and starts the periodic Struct1 request. Status text goes out through sendData.
 ''' </summary>
 Public Class SimConnect_BaseData
@@ -54,6 +54,14 @@ Public Class SimConnect_BaseData
         p3d_simconnect.AddToDataDefinition(SimConnectEnums.DEFINITIONS.LocationStuct, "PLANE PITCH DEGREES", "Degrees", SIMCONNECT_DATATYPE.FLOAT64, 0.0F, SimConnect.SIMCONNECT_UNUSED)
         p3d_simconnect.AddToDataDefinition(SimConnectEnums.DEFINITIONS.LocationStuct, "PLANE BANK DEGREES", "Degrees", SIMCONNECT_DATATYPE.FLOAT64, 0.0F, SimConnect.SIMCONNECT_UNUSED)
         p3d_simconnect.RegisterDataDefineStruct(Of SimConnectStructs.LocationStruct)(SimConnectEnums.DEFINITIONS.LocationStuct)
+
+        'Attitude corrections: heading, pitch and bank, one FLOAT64 each
+        p3d_simconnect.AddToDataDefinition(SimConnectEnums.DEFINITIONS.Struct10, "PLANE HEADING DEGREES TRUE", "Degrees", SIMCONNECT_DATATYPE.FLOAT64, 0.0F, SimConnect.SIMCONNECT_UNUSED)
+        p3d_simconnect.RegisterDataDefineStruct(Of SimConnectStructs.Struct10)(SimConnectEnums.DEFINITIONS.Struct10)
+        p3d_simconnect.AddToDataDefinition(SimConnectEnums.DEFINITIONS.Struct15, "PLANE PITCH DEGREES", "Degrees", SIMCONNECT_DATATYPE.FLOAT64, 0.0F, SimConnect.SIMCONNECT_UNUSED)
+        p3d_simconnect.RegisterDataDefineStruct(Of SimConnectStructs.Struct15)(SimConnectEnums.DEFINITIONS.Struct15)
+        p3d_simconnect.AddToDataDefinition(SimConnectEnums.DEFINITIONS.Struct16, "PLANE BANK DEGREES", "Degrees", SIMCONNECT_DATATYPE.FLOAT64, 0.0F, SimConnect.SIMCONNECT_UNUSED)
+        p3d_simconnect.RegisterDataDefineStruct(Of SimConnectStructs.Struct16)(SimConnectEnums.DEFINITIONS.Struct16)
 
         'map events for time setting
         p3d_simconnect.MapClientEventToSimEvent(SimConnectEnums.EVENT_ID.EVENT_TIME_YEAR_SET, "ZULU_YEAR_SET")

@@ -30,7 +30,8 @@ Public Class SimConnectEnums
     End Enum
 
     Enum GENERAL_EVENTS
-        KEY_REFRESH_SCENERY
+        ' Client event ids share one space with AIRCRAFT_EVENTS and EVENT_ID, so this one follows theirs.
+        KEY_REFRESH_SCENERY = 37
     End Enum
 
     Enum AIRCRAFT_EVENTS

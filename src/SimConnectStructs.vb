@@ -83,9 +83,8 @@ Public Class SimConnectStructs
 
         Dim latitude As Double
         ''' <summary>
-        ''' Struct5 adds up to 169 bytes: 32 for the first four Doubles, 24 for six Singles, 8 for
-        ''' two Integers, 16 for two Doubles, 64 for the two strings, then 4+4+1+4+12. The single
-        ''' Byte puts SlewActive at an odd offset, which Pack 1 allows.
+        ''' Struct5 adds up to 172 bytes: 32 for the first four Doubles, 24 for six Singles, 8 for
+        ''' two Integers, 16 for two Doubles, 64 for the two strings, then 4+4+4+4+12.
         ''' </summary>
         Dim longitude As Double
         Dim altitude As Double
@@ -109,7 +108,7 @@ Public Class SimConnectStructs
 
         Dim SimOnGround As Boolean
         Dim GroundVelocity As Single
-        Dim SurfaceType As Byte
+        Dim SurfaceType As Integer
         Dim SlewActive As Boolean
         Dim EngineType As Integer
         Dim EngineNumber As Integer
@@ -382,13 +381,14 @@ Public Class SimConnectStructs
 
     ''' <summary>
     ''' There is no StructLayout attribute, so the default sequential layout with normal alignment
-    ''' applies. Two Integers give 8 bytes either way.
+    ''' applies. Two Doubles give 16 bytes either way, wind velocity then direction as RegisterAmbient
+    ''' defines them.
     ''' </summary>
     Public Structure Struct12
 
         ' DEFINE PROPERTIES PANEL
-        Dim AmbWindDir As Integer
-        Dim AmbWindSpd As Integer
+        Dim AmbWindSpd As Double
+        Dim AmbWindDir As Double
 
     End Structure
 

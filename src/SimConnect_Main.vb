@@ -77,7 +77,7 @@ Public Class SimConnect_Main
     Private SimpleControls As SimConnectStructs.Struct18
 
     Private Sub mTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mTimer.Tick
-
+        Recieve()
     End Sub
 
     Private Sub getSimConnectVersion()
@@ -366,6 +366,13 @@ Public Class SimConnect_Main
         If Not mManualReceive Then
             mTimer.Start()
         End If
+        If mCustomModeReq Then
+            SetModeCustom()
+        End If
+        If mMapAircraftEvents Then
+            MapAircraftClientEvents()
+        End If
+        MapClientEvents()
         ' Menu and hot key setup needs an open connection, so it runs here. It runs before
         ' mConnected is set: if it throws, the exception leaves ReceiveMessage and Recieve reports
         ' it, and simConnected(True) is not raised from here.
@@ -730,7 +737,7 @@ Public Class SimConnect_Main
         Else
 
             ' 60 is the display time in seconds.
-            p3d_simconnect.Text(SIMCONNECT_TEXT_TYPE.PRINT_WHITE, 60, SimConnectEnums.EVENT_ID.EVENT_TEXT, messagestr)
+            p3d_simconnect.Text(SIMCONNECT_TEXT_TYPE.SCROLL_WHITE, 60, SimConnectEnums.EVENT_ID.EVENT_TEXT, messagestr)
 
         End If
     End Sub
@@ -1042,6 +1049,11 @@ Public Class SimConnect_Main
     End Sub
 
     Private Sub mSimconnectComms_sendData(ByVal value As String) Handles mSimconnectComms.sendData
+
+        RaiseEvent sendSimconnectMessage(value)
+    End Sub
+
+    Private Sub mSimconnectWx_sendData(ByVal value As String) Handles mSimconnectWx.sendData
 
         RaiseEvent sendSimconnectMessage(value)
     End Sub

@@ -15,6 +15,21 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
+    Public Sub AutomaticReceivePumpsMessagesAfterTheOpenReply()
+        Dim host As New Host(connect:=False)
+        host.Sim.connect(False, False, False)
+        host.Sim.Recieve()
+        Simulator.Aircraft(0)("TITLE") = "Pumped"
+        Dim deadline As Date = Date.Now.AddSeconds(5)
+        While host.General.title <> "Pumped" AndAlso Date.Now < deadline
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        host.Sim.closeConnection()
+        Assert.Equal("Pumped", host.General.title)
+    End Sub
+
+    <Fact>
     Public Sub ConnectFailsWhileTheSimulatorIsNotRunning()
         Dim host As New Host(connect:=False)
         Simulator.Running = False

@@ -23,6 +23,23 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub EnvironmentDataKeepsItsLastFields()
+        Dim host As New Host()
+        Dim user As Dictionary(Of String, Object) = Simulator.Aircraft(0)
+        user("SURFACE TYPE") = 4
+        user("IS SLEW ACTIVE") = True
+        user("ENGINE TYPE") = 1
+        user("NUMBER OF ENGINES") = 2
+        user("SIMULATION RATE") = 8
+        host.Sim.MaualReceive()
+        Assert.Equal(4, host.Environment.SurfaceType)
+        Assert.True(host.Environment.SlewActive)
+        Assert.Equal(1, host.Environment.EngineType)
+        Assert.Equal(2, host.Environment.EngineNumber)
+        Assert.Equal(8, host.Environment.SimulationRate)
+    End Sub
+
+    <Fact>
     Public Sub FirstTitledGeneralDataMarksTheConnection()
         Dim host As New Host()
         host.Sim.closeConnection()

@@ -18,6 +18,7 @@ Public Class Host
     Public Instruments As SimConnectStructs.Struct3
     Public Environment As SimConnectStructs.Struct5
     Public Comms As SimConnectStructs.Struct9
+    Public Ambient As SimConnectStructs.Struct12
 
     Public Sub New(Optional connect As Boolean = True, Optional customMode As Boolean = False, Optional mapAircraftEvents As Boolean = False)
         Simulator.Reset()
@@ -44,6 +45,9 @@ Public Class Host
     End Sub
     Private Sub OnComms(value As SimConnectStructs.Struct9) Handles Sim.sendCommsData
         Comms = value
+    End Sub
+    Private Sub OnAmbient(value As SimConnectStructs.Struct12) Handles Sim.sendAmbient
+        Ambient = value
     End Sub
     Private Sub OnPaused(value As Boolean) Handles Sim.SimIsPaused
         Raised.Add("paused " & value)
