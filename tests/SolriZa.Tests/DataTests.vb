@@ -56,4 +56,16 @@ Public Class DataTests
         Assert.Contains("Sim Msg: Unknown request ID: 99", host.Messages)
     End Sub
 
+    <Fact>
+    Public Sub EveryAircraftIsSentToTheHost()
+        Dim host As New Host()
+        Simulator.Aircraft(0)("ATC ID") = "USER"
+        Dim other As Dictionary(Of String, Object) = Simulator.AddAircraft()
+        other("ATC ID") = "OTHER"
+        other("PLANE LATITUDE") = 1
+        host.Sim.Request_LocalAC()
+        host.Sim.MaualReceive()
+        Assert.Equal({"USER", "OTHER"}, host.LocalAircraft)
+    End Sub
+
 End Class

@@ -19,6 +19,9 @@ Public Class Host
     Public Environment As SimConnectStructs.Struct5
     Public Comms As SimConnectStructs.Struct9
     Public Ambient As SimConnectStructs.Struct12
+    Public ReadOnly LocalAircraft As New List(Of String)
+    Public ReadOnly Metars As New List(Of String)
+    Public CloudState As Object()
 
     Public Sub New(Optional connect As Boolean = True, Optional customMode As Boolean = False, Optional mapAircraftEvents As Boolean = False)
         Simulator.Reset()
@@ -48,6 +51,15 @@ Public Class Host
     End Sub
     Private Sub OnAmbient(value As SimConnectStructs.Struct12) Handles Sim.sendAmbient
         Ambient = value
+    End Sub
+    Private Sub OnLocalAircraft(value As SimConnectStructs.Struct11) Handles Sim.sendLocalAC
+        LocalAircraft.Add(value.LAC_ATCID)
+    End Sub
+    Private Sub OnWeather(value As SimConnectStructs.StructWeather) Handles Sim.sendWeatherData
+        Metars.Add(value.METAR_Str)
+    End Sub
+    Private Sub OnCloudState(value As Object()) Handles Sim.sendCloudState
+        CloudState = value
     End Sub
     Private Sub OnPaused(value As Boolean) Handles Sim.SimIsPaused
         Raised.Add("paused " & value)
