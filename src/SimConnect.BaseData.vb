@@ -99,9 +99,8 @@ Public Class SimConnect_BaseData
     ''' </summary>
     Friend Sub requestData(ByVal p3d_simconnect As SimConnect)
 
-        ' Only an exception whose message holds 0xC000020D raises sendData; any other
-        ' exception ends the call without an event. Option Compare Text makes the InStr match
-        ' ignore case.
+        ' An exception whose message holds 0xC000020D is reported as the simulator closing, any
+        ' other with its own message. Option Compare Text makes the InStr match ignore case.
         Try
 
             p3d_simconnect.RequestDataOnSimObject(SimConnectEnums.DATA_REQUESTS.REQUEST_GENERAL, SimConnectEnums.DEFINITIONS.Struct1,
@@ -115,6 +114,8 @@ Public Class SimConnect_BaseData
                 If Not p3d_simconnect Is Nothing Then
                     p3d_simconnect = Nothing
                 End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
         End Try
     End Sub

@@ -46,6 +46,8 @@ Public Class SimConnect_Comms
                 If Not p3d_simconnect Is Nothing Then
                     p3d_simconnect = Nothing
                 End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
         End Try
     End Sub

@@ -64,8 +64,7 @@ Public Class SimConnect_Environment
 
     ''' <summary>
     ''' Same period, interval and limit as the Struct1 request, so data arrives about every two
-    ''' seconds until cancelled. This catch raises no sendData, even for the closed-simulator
-    ''' HRESULT, and any other exception is dropped.
+    ''' seconds until cancelled. A failed request is reported through sendData.
     ''' </summary>
     Friend Sub RequestData(ByVal p3d_simconnect As SimConnect)
 
@@ -76,9 +75,12 @@ Public Class SimConnect_Environment
             'Looking for error message as follows: P3D Status: Error: HRESULT=0xC000020D (FSEvents.cpp #1168) on dev/build 40481 (Prepar3D.exe 4.5.13.30481)
             If InStr(ex.Message, "0xC000020D") > 0 Then
                 'P3D was closed ...
+                RaiseEvent sendData("SimConnect Msg: P3D closed while ASE Connected!")
                 If Not p3d_simconnect Is Nothing Then
                     p3d_simconnect = Nothing
                 End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
 
         End Try
@@ -114,6 +116,8 @@ Public Class SimConnect_Environment
                 If Not p3d_simconnect Is Nothing Then
                     p3d_simconnect = Nothing
                 End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
         End Try
 

@@ -69,12 +69,14 @@ Public Class SimConnect_Instruments
             ' Watch for a quit message from the server 
         Catch ex As Exception
             ' Only an exception whose message holds this code is reported as the simulator
-            ' closing. Any other exception is swallowed with no message.
+            ' closing. Any other exception is reported with its own message.
             If InStr(ex.Message, "0xC000020D", CompareMethod.Text) > 0 Then
                 RaiseEvent sendData("SimConnect Msg: P3D closed while XHangar Connected!")
                 If p3d_simconnect IsNot Nothing Then
                     p3d_simconnect = Nothing
                 End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
         End Try
 
@@ -104,17 +106,17 @@ Public Class SimConnect_ActivationContextHelper
         Public lpApplicationName As String
     End Structure
 
-    <DllImport("KERNEL32.dll")> _
+    <DllImport("KERNEL32.dll", SetLastError:=True)> _
     Private Shared Function CreateActCtx(ByRef contextData As ACTCTX) As IntPtr
     End Function
 
 
     <DllImport("KERNEL32.dll")> _
-    Private Shared Function ActivateActCtx(hActCtx As IntPtr, ByRef lpCookie As UInteger) As Boolean
+    Private Shared Function ActivateActCtx(hActCtx As IntPtr, ByRef lpCookie As IntPtr) As Boolean
     End Function
 
     <DllImport("KERNEL32.dll")> _
-    Private Shared Function DeactivateActCtx(dwFlags As UInteger, lpCookie As UInteger) As Boolean
+    Private Shared Function DeactivateActCtx(dwFlags As UInteger, lpCookie As IntPtr) As Boolean
     End Function
 
 
@@ -151,7 +153,7 @@ Public Class SimConnect_ActivationContextHelper
 #End Region
 
     Public Sub Clear()
-        If m_hActCtx.ToInt32() <> 0 Then
+        If m_hActCtx <> IntPtr.Zero Then
             ReleaseActCtx(m_hActCtx)
             m_hActCtx = IntPtr.Zero
         End If
@@ -174,9 +176,13 @@ Public Class SimConnect_ActivationContextHelper
         actContext.dwFlags = ACTCTX_FLAG_ASSEMBLY_DIRECTORY_VALID
 
         Try
-            ' True means only that the call did not throw. The handle is kept for ActivateContext
-            ' and the release calls.
+            ' The handle is kept for ActivateContext and the release calls. An invalid handle means
+            ' no context was made: dwError then holds the reason.
             m_hActCtx = CreateActCtx(actContext)
+            If m_hActCtx = New IntPtr(-1) Then
+                dwError = CUInt(Marshal.GetLastWin32Error())
+                Return False
+            End If
             Return True
         Catch ex As Exception
             Return False
@@ -200,8 +206,7 @@ Public Class SimConnect_ActivationContextHelper
     Public Function DeactivateContext(cookie As IntPtr, ByRef dwError As UInteger) As Boolean
         Try
             ' Flags 0 deactivates only the context matched by the cookie.
-            DeactivateActCtx(0, cookie)
-            Return True
+            Return DeactivateActCtx(0, cookie)
         Catch ex As Exception
             Return False
         End Try

@@ -19,11 +19,13 @@ Public Class SimConnect_Wx_Main
             ' request.
             p3d_simconnect.RequestDataOnSimObjectType(SimConnectEnums.DATA_REQUESTS.REQUEST_AMBIENT, SimConnectEnums.DEFINITIONS.Struct12, 5000, SIMCONNECT_SIMOBJECT_TYPE.AIRCRAFT)
         Catch ex As Exception
-            ' Only the exception whose message contains this code is reported, and the match
-            ' ignores case. Any other exception from the request is swallowed with no message.
+            ' The exception whose message contains this code is reported as the simulator
+            ' closing, and the match ignores case. Any other is reported with its own message.
             If InStr(ex.Message, "0xC000020D", CompareMethod.Text) > 0 Then
                 RaiseEvent sendData("SimConnect Msg: P3D closed while this application was Connected!")
                 If Not p3d_simconnect Is Nothing Then : p3d_simconnect = Nothing : End If
+            Else
+                RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
         End Try
 

@@ -22,11 +22,14 @@ Public Class ActivationContextTests
     End Sub
 
     <Fact>
-    Public Sub ContextWithoutAManifestFileGivesNoCookie()
+    Public Sub ContextWithoutAManifestFileFailsAndGivesNoCookie()
         Dim helper As New SimConnect_ActivationContextHelper()
         Dim dwError As UInteger
-        helper.CreateContext(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()), Path.GetTempPath(), dwError)
-        Assert.Equal(IntPtr.Zero, helper.ActivateContext(dwError))
+        Assert.False(helper.CreateContext(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()), Path.GetTempPath(), dwError))
+        Assert.NotEqual(0UI, dwError)
+        Dim cookie As IntPtr = helper.ActivateContext(dwError)
+        Assert.Equal(IntPtr.Zero, cookie)
+        Assert.False(helper.DeactivateContext(cookie, dwError))
     End Sub
 
 End Class

@@ -49,6 +49,16 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub LightFlagsAreSingleBitsInTheOrderTheLightStatesAreRead()
+        Dim lights As SimConnectEnums.LIGHT_STATES() = {SimConnectEnums.LIGHT_STATES.Nav, SimConnectEnums.LIGHT_STATES.Beacon, SimConnectEnums.LIGHT_STATES.Landing,
+            SimConnectEnums.LIGHT_STATES.Taxi, SimConnectEnums.LIGHT_STATES.Strobe, SimConnectEnums.LIGHT_STATES.Panel, SimConnectEnums.LIGHT_STATES.Recognition,
+            SimConnectEnums.LIGHT_STATES.Wing, SimConnectEnums.LIGHT_STATES.Logo, SimConnectEnums.LIGHT_STATES.Cabin}
+        For bit As Integer = 0 To lights.Length - 1
+            Assert.Equal(1 << bit, CInt(lights(bit)))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub UnknownRequestIdIsReported()
         Dim host As New Host()
         host.Sim.p3d_simconnect.Post(New SIMCONNECT_RECV_SIMOBJECT_DATA With {.dwRequestID = 99, .dwData = {Nothing}})
