@@ -43,9 +43,6 @@ Public Class SimConnect_Comms
             If InStr(ex.Message, "0xC000020D") > 0 Then
                 'P3D was closed ...
                 RaiseEvent sendData("SimConnect Msg: P3D closed while ASE Connected!")
-                If Not p3d_simconnect Is Nothing Then
-                    p3d_simconnect = Nothing
-                End If
             Else
                 RaiseEvent sendData("Sim Error: " + ex.Message)
             End If
