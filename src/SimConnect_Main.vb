@@ -831,14 +831,10 @@ Public Class SimConnect_Main
         ' aileron deflection tests aileronCenterDeflection perfectly.
         ' however it can be used to detect that someone is displacing the ailerons
         ' as a simplification it is also able to detect wake turbulence excursions - so it permits them to pass 
-        ' multiple variables are used because of pass by value
 
         If Math.Abs(SimpleControls.aileronLeftDeflection) <= 0.001 And Math.Abs(SimpleControls.aileronRightDeflection) <= 0.001 Or wakeTurbulence = True Then
 
-            Dim vas10 As SimConnectStructs.Struct10
-            vas10 = New SimConnectStructs.Struct10
-            vas10 = s10
-            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct10, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, vas10)
+            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct10, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, s10)
         End If
     End Sub
     Public Sub SendRotationX(ByVal s10 As SimConnectStructs.Struct15, ByVal wakeTurbulence As Boolean)
@@ -846,10 +842,7 @@ Public Class SimConnect_Main
         ' elevator deflection, unlike the 0.001 tolerance used for the ailerons.
         If Math.Abs(SimpleControls.elevatorDeflection - 0.0) <= Double.Epsilon Or wakeTurbulence = True Then
 
-            Dim vas10 As SimConnectStructs.Struct15
-            vas10 = New SimConnectStructs.Struct15
-            vas10 = s10
-            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct15, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, vas10)
+            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct15, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, s10)
         End If
     End Sub
     Public Sub SendRotationY(ByVal s10 As SimConnectStructs.Struct16, ByVal wakeTurbulence As Boolean)
@@ -857,21 +850,14 @@ Public Class SimConnect_Main
         ' unless wakeTurbulence is True.
         If Math.Abs(SimpleControls.rudderDeflection - 0.0) <= Double.Epsilon Or wakeTurbulence = True Then
 
-            Dim vas10 As SimConnectStructs.Struct16
-            vas10 = New SimConnectStructs.Struct16
-            vas10 = s10
-            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct16, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, vas10)
+            p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.Struct16, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, s10)
         End If
     End Sub
     Public Sub SendCameraMove(ByVal s10 As SimConnectStructs.Struct17)
 
 
-        Dim vas10 As SimConnectStructs.Struct17
-        vas10 = New SimConnectStructs.Struct17
-        vas10 = s10
-
         'This function moves the 3d perspective (eyepoint)
-        p3d_simconnect.CameraSetRelative6DOF(vas10.DeltaX, vas10.DeltaY, vas10.DeltaZ, vas10.RotationX, vas10.RotationY, vas10.RotationZ)
+        p3d_simconnect.CameraSetRelative6DOF(s10.DeltaX, s10.DeltaY, s10.DeltaZ, s10.RotationX, s10.RotationY, s10.RotationZ)
 
 
     End Sub
