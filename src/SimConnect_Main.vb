@@ -310,31 +310,30 @@ Public Class SimConnect_Main
             Try
                 Select Case eventID
                     Case 0
-                        ' Object 0 is SIMCONNECT_OBJECT_ID_USER, the user aircraft.
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE1_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE1_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 1
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE2_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE2_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 2
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE3_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE3_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 3
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE4_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ENGINE4_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 6
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ELECTRICAL_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_ELECTRICAL_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 8
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_HYDRAULIC_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_HYDRAULIC_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 9
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_TOTAL_BRAKE_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_TOTAL_BRAKE_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 4
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_STATIC_PORT_BLOCKAGE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_STATIC_PORT_BLOCKAGE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 5
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_PITOT_BLOCKAGE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_PITOT_BLOCKAGE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 7
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_VACUUM_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_VACUUM_FAILURE, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 10
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_AIRCRAFT_EXIT, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_AIRCRAFT_EXIT, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                     Case 11
 
-                        p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_JETWAY, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                        p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.AIRCRAFT_EVENTS.KEY_TOGGLE_JETWAY, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
 
                         ' mJetwayOpen only mirrors the toggles sent from here and assumes the
                         ' jetway is closed at start; it is never read back from the sim. It flips
@@ -867,7 +866,7 @@ Public Class SimConnect_Main
         ' instead of being thrown.
         Try
             ' do not use the pause puton or pauseoff if you have simulated an imaginary visual simulation position and have highly autonomous vehicles
-            p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.GENERAL_EVENTS.KEY_REFRESH_SCENERY, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+            p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.GENERAL_EVENTS.KEY_REFRESH_SCENERY, 0, SimConnectEnums.GROUP_ID.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
 
         Catch ex As Exception
             RaiseEvent sendSimconnectMessage("Sim Error: " + ex.Message)
@@ -928,10 +927,10 @@ Public Class SimConnect_Main
         ' A year of 1 means no time events are sent and the sim clock stays as it is. Otherwise
         ' the time is set to the full hour, because minute is always 0.
         If year <> 1 Then
-            p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.EVENT_ID.EVENT_TIME_YEAR_SET, CType(year, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
-            p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.EVENT_ID.EVENT_TIME_DAY_SET, CType(day, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
-            p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.EVENT_ID.EVENT_TIME_HOUR_SET, CType(hour, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
-            p3d_simconnect.TransmitClientEvent(0, SimConnectEnums.EVENT_ID.EVENT_TIME_MINUTE_SET, CType(minute, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+            p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.EVENT_ID.EVENT_TIME_YEAR_SET, CType(year, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+            p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.EVENT_ID.EVENT_TIME_DAY_SET, CType(day, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+            p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.EVENT_ID.EVENT_TIME_HOUR_SET, CType(hour, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+            p3d_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, SimConnectEnums.EVENT_ID.EVENT_TIME_MINUTE_SET, CType(minute, UInteger), SimConnectEnums.GROUP_ID.GROUP2, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
         End If
 
         p3d_simconnect.SetDataOnSimObject(SimConnectEnums.DEFINITIONS.LocationStuct, SimConnect.SIMCONNECT_OBJECT_ID_USER, SIMCONNECT_DATA_SET_FLAG.DEFAULT, locationinfo)
