@@ -558,7 +558,7 @@ Public Class SimConnect_Main
     End Sub
 
     Private Sub p3d_simconnect_OnRecvSimobjectDataBytype(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_SIMOBJECT_DATA_BYTYPE)
-        Select Case CType(data.dwRequestID, SimConnectEnums.DATA_REQUESTS)
+        Select Case data.dwRequestID
             Case SimConnectEnums.DATA_REQUESTS.REQUEST_AIRCRAFT
                 ' this sends a value for each and every aircraft in the current simulation
                 Dim otherAC As SimConnectStructs.Struct11
@@ -577,7 +577,7 @@ Public Class SimConnect_Main
 
     Private Sub p3d_simconnect_OnRecvWxCloudState(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_CLOUD_STATE)
         ' Only REQUEST_CLOUD_STATE is forwarded; other request ids are dropped without a message.
-        Select Case CType(data.dwRequestID, SimConnectEnums.DATA_REQUESTS)
+        Select Case data.dwRequestID
             Case SimConnectEnums.DATA_REQUESTS.REQUEST_CLOUD_STATE
                 Dim values() As Object
                 values = data.rgbData
@@ -589,7 +589,7 @@ Public Class SimConnect_Main
 
     Private Sub p3d_simconnect_OnRecvWxObs(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_WEATHER_OBSERVATION)
         Dim s11 As SimConnectStructs.StructWeather
-        Select Case CType(data.dwRequestID, SimConnectEnums.DATA_REQUESTS)
+        Select Case data.dwRequestID
             Case SimConnectEnums.DATA_REQUESTS.REQUEST_WEATHER
                 s11 = New SimConnectStructs.StructWeather
                 ' Only the METAR text is copied; the rest of the observation is not passed on.
