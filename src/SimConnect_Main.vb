@@ -588,13 +588,13 @@ Public Class SimConnect_Main
     End Sub
 
     Private Sub p3d_simconnect_OnRecvWxObs(ByVal sender As LockheedMartin.Prepar3D.SimConnect.SimConnect, ByVal data As LockheedMartin.Prepar3D.SimConnect.SIMCONNECT_RECV_WEATHER_OBSERVATION)
-        Dim s11 As SimConnectStructs.StructWeather
+        Dim weather As SimConnectStructs.StructWeather
         Select Case data.dwRequestID
             Case SimConnectEnums.DATA_REQUESTS.REQUEST_WEATHER
-                s11 = New SimConnectStructs.StructWeather
+                weather = New SimConnectStructs.StructWeather
                 ' Only the METAR text is copied; the rest of the observation is not passed on.
-                s11.METAR_Str = data.szMetar
-                RaiseEvent sendWeatherData(s11)
+                weather.METAR_Str = data.szMetar
+                RaiseEvent sendWeatherData(weather)
 
         End Select
     End Sub
