@@ -169,10 +169,8 @@ Public Class SimConnect_ActivationContextHelper
     Public Function CreateContext(manifestPath As String, rootfolder As String, ByRef dwError As UInteger) As Boolean
         Dim actContext As New ACTCTX()
         actContext.cbSize = Marshal.SizeOf(GetType(ACTCTX))
-        actContext.dwFlags = 0
         actContext.lpSource = manifestPath
         actContext.lpAssemblyDirectory = rootfolder
-        ' Overwrites the zero set above, so this flag is the only one sent.
         actContext.dwFlags = ACTCTX_FLAG_ASSEMBLY_DIRECTORY_VALID
 
         Try
