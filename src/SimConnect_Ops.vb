@@ -143,13 +143,11 @@ Public Class SimConnect_ActivationContextHelper
         Me.disposedValue = True
     End Sub
 
-#Region " IDisposable Support "
     Public Sub Dispose() Implements System.IDisposable.Dispose
         ' Ne changez pas ce code. Placez le code de nettoyage dans Dispose(ByVal disposing As Boolean).
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
-#End Region
 #End Region
 
     Public Sub Clear()
